@@ -18,6 +18,7 @@ Public Class LogonApplicationSeven
                     If y = UBound(fullcommand) Then
                         MsgBox("Filename not specified.")
                         errorr = False
+                        Exit Select
                     Else
                         errorr = True
                         ' Changing y inside the For loop skips the path token, so the next pass
@@ -56,7 +57,6 @@ Public Class LogonApplicationSeven
             Select Case languageapp
                 Case "sp"
                     MsgBox("Error al buscar el archivo para aplicar, asegurese que backgroundDefault.jpg se encuentre junto a este programa", MsgBoxStyle.Critical, "Error")
-                    Exit Sub
                 Case "en"
                     MsgBox("backgroundDefault.jpg file is missing, please, use this program only with Dot Theme Creator Distribution", MsgBoxStyle.Critical, "Error")
             End Select
@@ -135,6 +135,7 @@ Public Class LogonApplicationSeven
                 Case "en"
                     MsgBox("Restauring error, maybe you need more privileges", MsgBoxStyle.Critical, "Error")
             End Select
+            Exit Sub
         End Try
 
 
@@ -142,7 +143,6 @@ Public Class LogonApplicationSeven
         Try
             Dim lockscreen As System.Diagnostics.Process
             lockscreen = New System.Diagnostics.Process
-            ' The lock runs even when the registry write failed.
             lockscreen.StartInfo.FileName = Environment.GetEnvironmentVariable("windir") + "\System32\rundll32.exe"
 
             lockscreen.StartInfo.Arguments = " user32.dll,LockWorkStation"
@@ -163,6 +163,7 @@ Public Class LogonApplicationSeven
                     Exit Sub
                 Case "en"
                     MsgBox("backgroundDefault.jpg file is missing, please, use this program only with Dot Theme Creator Distribution", MsgBoxStyle.Critical, "Error")
+                    Exit Sub
             End Select
         End Try
 

@@ -89,11 +89,8 @@ Public Class LogonApplicationSevenTests
     End Sub
 
     <Fact>
-    Public Sub SwitchWithoutFileNameWarnsTwiceThenFallsBackToTheDefaultPath()
+    Public Sub SwitchWithoutFileNameWarnsOnceThenFallsBackToTheDefaultPath()
         Start("/en", "/f")
-        WaitFor("LogonApplicationSeven")
-        Click("OK")
-        Threading.Thread.Sleep(1000)
         WaitFor("LogonApplicationSeven")
         Click("OK")
         WaitFor("Error")
@@ -147,5 +144,17 @@ Public Class LogonApplicationSevenTests
         App.Kill()
         Assert.DoesNotContain("LockWorkStation", App.StandardOutput.ReadToEnd())
         Assert.False(Directory.Exists(Path.Combine(Dir, BackgroundKey)))
+    End Sub
+
+    <Fact>
+    Public Sub UseThisLogonWhenTheCopyFailsShowsErrorAndKeepsTheWindowOpen()
+        Directory.CreateDirectory(Path.Combine(Dir, "windir/System32/oobe/info/backgrounds/backgroundDefault.jpg"))
+        Start("/en", "/f", "backgroundDefault.jpg")
+        Click("Use this logon")
+        WaitFor("Error")
+        Click("OK")
+        Threading.Thread.Sleep(1000)
+        Assert.Null(Find("Logon"))
+        Assert.NotNull(Find("Logon to use 1.0.0"))
     End Sub
 End Class
