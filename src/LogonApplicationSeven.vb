@@ -5,9 +5,9 @@ Public Class LogonApplicationSeven
         '//Form Settings:
         Dim y As Integer
         Dim fullcommand() As String
-        Dim errorr As Boolean = False
+        Dim collectingPath As Boolean = False
         ' Command() is split on single spaces, so a path with spaces arrives as several pieces;
-        ' errorr True means later pieces still belong to the /f path.
+        ' collectingPath True means later pieces still belong to the /f path.
         fullcommand = Split(Microsoft.VisualBasic.Command(), " ")
         For y = LBound(fullcommand) To UBound(fullcommand)
             Select Case LCase(fullcommand(y))
@@ -17,17 +17,17 @@ Public Class LogonApplicationSeven
                     ' With /f as the last token there is no path, so logonPath keeps its default.
                     If y = UBound(fullcommand) Then
                         MsgBox("Filename not specified.")
-                        errorr = False
+                        collectingPath = False
                         Exit Select
                     Else
-                        errorr = True
+                        collectingPath = True
                         ' Changing y inside the For loop skips the path token, so the next pass
                         ' never tests it as a switch.
                         y = y + 1
                     End If
                     If Strings.Left(fullcommand(y), 1) = "/" Then
                         MsgBox("Invalid filename.")
-                        errorr = False
+                        collectingPath = False
                     Else
                         logonPath = fullcommand(y)
                     End If
@@ -39,10 +39,10 @@ Public Class LogonApplicationSeven
                     ' Example: "/f C:\My Pics\a.jpg" splits into "/f", "C:\My", "Pics\a.jpg" and
                     ' is rebuilt as "C:\My Pics\a.jpg". A doubled space gives an empty piece,
                     ' which is joined back as a doubled space.
-                    If errorr = True Then
+                    If collectingPath = True Then
                         ' An unrecognised switch stops the collection of path pieces.
                         If Strings.Left(fullcommand(y), 1) = "/" Then
-                            errorr = False
+                            collectingPath = False
                         Else
                             logonPath = logonPath & " " & fullcommand(y)
                         End If
