@@ -1,7 +1,7 @@
 Public Class LogonApplicationSeven
     Public languageapp As String = "en"
     Public logonPath As String = Application.StartupPath & "\backgroundDefault.jpg"
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub LogonApplicationSeven_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '//Form Settings:
         Dim y As Integer
         Dim fullcommand() As String
