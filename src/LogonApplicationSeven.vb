@@ -117,11 +117,9 @@ Public Class LogonApplicationSeven
     Sub restaurar_logon()
         ' //Deshabilitar custom logon
         Try
-            Dim RegistryKeyRestaurar As Microsoft.Win32.RegistryKey
             ' CreateSubKey opens the key for writing or creates it. Under LocalMachine this needs
             ' admin rights, and a failure goes to the Catch.
-            RegistryKeyRestaurar = My.Computer.Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Authentication\LogonUI\Background")
-            RegistryKeyRestaurar.SetValue("OEMBackground", 0)
+            My.Computer.Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Authentication\LogonUI\Background").SetValue("OEMBackground", 0)
             Select Case languageapp
                 Case "sp"
                     MsgBox("Logon Restaurado.", MsgBoxStyle.Information, "Logon")
@@ -169,14 +167,12 @@ Public Class LogonApplicationSeven
 
 
         '//Activar custom logon
-        Dim RegistryKeyInstall As Microsoft.Win32.RegistryKey
         Try
             ' If the key is absent, OpenSubKey gives Nothing and the call throws into the Catch.
             ' An absent value compares equal to 0 and so gets set. A value that is already nonzero
             ' is left unchanged.
             If My.Computer.Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Authentication\LogonUI\Background").GetValue("OEMBackground") = 0 Then
-                RegistryKeyInstall = My.Computer.Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Authentication\LogonUI\Background")
-                RegistryKeyInstall.SetValue("OEMBackground", 1)
+                My.Computer.Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Authentication\LogonUI\Background").SetValue("OEMBackground", 1)
             End If
         Catch
             Select Case languageapp
